@@ -528,7 +528,7 @@ Public Class XLib
             Try
                 Dim sFullPathToExportTo As String = pgSender.MapPath(sExpPath)
                 Dim fsNew As New System.IO.FileStream(sFullPathToExportTo, IO.FileMode.Create)
-                Dim xwNew As New Xml.XmlTextWriter(fsNew, System.Text.Encoding.Unicode)
+                Dim xwNew As New System.Xml.XmlTextWriter(fsNew, System.Text.Encoding.Unicode)
                 If bSchema Then
                     dsToExport.WriteXml(xwNew, XmlWriteMode.WriteSchema)
                 Else
@@ -565,7 +565,7 @@ Public Class XLib
             (ByRef pgSender As Page, ByRef msStream As IO.MemoryStream, ByVal sSendName As String, _
             Optional ByVal sSendType As String = "Unknown / Unknown")
         Dim dChars(msStream.Length) As Char
-        Dim d As Text.Decoder = Text.Encoding.UTF8.GetDecoder()
+        Dim d As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
         d.GetChars(msStream.GetBuffer(), 0, msStream.Length, dChars, 0)
         Dim sFileString As String = New String(dChars)
         pgSender.Response.ClearContent()
