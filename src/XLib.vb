@@ -679,7 +679,7 @@ Public Class XLib
             If nVLoc = 0 Then
                 sRet = Right(sStyle, Len(sStyle) - (nLoc + Len(sKey)))
             Else
-                sRet = Mid(sStyle, nLoc + Len(sKey) + 1, nVLoc - (nLoc + Len(sKey) + 1))
+                sRet = Mid(sStyle, nLoc + Len(sKey), nVLoc - (nLoc + Len(sKey)))
             End If
         End If
         GetItemFromStyle = Trim(sRet)
@@ -759,7 +759,7 @@ Public Class XLib
         Dim sURL As String
         sURL = CStr("mailto:" + JavaSafeString(sEMail) & _
                 IIf(Trim(JavaSafeString(sSubj)) = "", "", "?subject=" + JavaSafeString(sSubj)) & _
-                IIf(Trim(JavaSafeString(sBody)) = "", "", "?&body=" + JavaSafeString(sBody)))
+                IIf(Trim(JavaSafeString(sBody)) = "", "", IIf(Trim(JavaSafeString(sSubj)) = "", "?", "") & "&body=" + JavaSafeString(sBody)))
         OpenWindow(pgSender, sURL, 50, 50, , "oEMWind", True)
     End Sub
 
@@ -1167,7 +1167,7 @@ Public Class XLib
         sFunction += "	var " & sWindowName & " = window.open(sURL, '_blank', sFeature);"
         If Not bNoFocus Then
             sFunction += "	" & sWindowName & ".focus();"
-            sFunction += "	if (nMax = 1) {"
+            sFunction += "	if (nMax == 1) {"
             sFunction += "		" & sWindowName & ".moveTo(0,0);"
             sFunction += "	}"
         End If
@@ -1234,7 +1234,7 @@ Public Class XLib
         sFunction += "	var " & sWindowName & " = window.open(sURL, sTarg, sFeature);"
         If Not bNoFocus Then
             sFunction += "	" & sWindowName & ".focus();"
-            sFunction += "	if (nMax = 1) {"
+            sFunction += "	if (nMax == 1) {"
             sFunction += "		" & sWindowName & ".moveTo(0,0);"
             sFunction += "	}"
         End If
@@ -1917,7 +1917,7 @@ Public Class XLib
         sJava += "	evt = (evt) ? evt : event;"
         sJava += "	var charCode = (evt.charCode) ? evt.charCode : ((evt.keyCode) ? evt.keyCode:"
         sJava += "		((evt.which) ? evt.which : 0));"
-        sJava += "	if ((charCode > 54 && charCode < 91) || (charCode > 96 && charCode < 123)) {"
+        sJava += "	if ((charCode > 64 && charCode < 91) || (charCode > 96 && charCode < 123)) {"
         sJava += "		return true;"
         sJava += "	} else {"
         sJava += "		alert('This is a character only field.');"
@@ -1973,7 +1973,7 @@ Public Class XLib
         If aControls.Length > 0 And Not pgSender.IsPostBack Then
             ClearTabOrder(pgSender)
             Dim oCtl As WebControl
-            For nLoopCnt = 0 To UBound(aControls, 1) - 1
+            For nLoopCnt = 0 To UBound(aControls, 1)
                 oCtl = pgSender.FindControl(Trim(aControls(nLoopCnt)))
                 If Not oCtl Is Nothing Then
                     If Left(aControls(nLoopCnt), 1) <> " " Then
@@ -1981,20 +1981,20 @@ Public Class XLib
                         If oCtl.Attributes("onKeyDown") Is Nothing Then
                             oCtl.Attributes.Add("onkeydown", _
                                 "if(event.keyCode == 13){ try { this.form." & _
-                                Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1) - 1, 0, nLoopCnt + 1))) & _
+                                Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1), 0, nLoopCnt + 1))) & _
                                 ".focus();" & _
-                                IIf(Left(Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1) - 1, 0, nLoopCnt + 1))), 3) = "txt", _
-                                    "this.form." & Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1) - 1, 0, nLoopCnt + 1))) & ".select();", _
+                                IIf(Left(Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1), 0, nLoopCnt + 1))), 3) = "txt", _
+                                    "this.form." & Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1), 0, nLoopCnt + 1))) & ".select();", _
                                     "") & _
                                 "event.cancel = true;return false;} catch(e) { }}")
                         Else
                             oCtl.Attributes.Add("onKeyDown", _
                                 oCtl.Attributes("onKeyDown").ToString() & _
                                 "if(event.keyCode == 13){ try { this.form." & _
-                                Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1) - 1, 0, nLoopCnt + 1))) & _
+                                Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1), 0, nLoopCnt + 1))) & _
                                 ".focus();" & _
-                                IIf(Left(Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1) - 1, 0, nLoopCnt + 1))), 3) = "txt", _
-                                    "this.form." & Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1) - 1, 0, nLoopCnt + 1))) & ".select();", _
+                                IIf(Left(Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1), 0, nLoopCnt + 1))), 3) = "txt", _
+                                    "this.form." & Trim(aControls(IIf(nLoopCnt = UBound(aControls, 1), 0, nLoopCnt + 1))) & ".select();", _
                                     "") & _
                                 "event.cancel = true;return false;} catch(e) { }}")
                         End If
@@ -2031,14 +2031,14 @@ Public Class XLib
 
             If oTxt.Attributes("onKeyUp") Is Nothing Then
                 oTxt.Attributes.Add("onKeyUp", "jsCountWordChar777 (this, this.form." & _
-                            oTxt2.ID & ", '" & sBTxt & "', " & sFMtch & ");")
+                            oTxt2.ID & ", " & sBTxt & ", " & sFMtch & ");")
             Else
                 oTxt.Attributes.Add("onKeyUp", oTxt.Attributes("onKeyUp").ToString() & _
-                            "jsCountWordChar777 (this, this.form." & oTxt2.ID & ", '" & sBTxt & "', " & _
+                            "jsCountWordChar777 (this, this.form." & oTxt2.ID & ", " & sBTxt & ", " & _
                             sFMtch & ");")
             End If
             WriteJava(pgSender, "jsCountWordChar777 (document.getElementById('" & oTxt.ID & _
-                    "'), document.getElementById('" & oTxt2.ID & "'), '" & sBTxt & "', " & _
+                    "'), document.getElementById('" & oTxt2.ID & "'), " & sBTxt & ", " & _
                     sFMtch & ");", "WordCharCount")
         End If
     End Sub

@@ -78,7 +78,7 @@ Public Class Host
     End Function
 End Class
 
-' Runs a job in Test.aspx through ASP.NET and gives back what the page sent.
+' Runs a job in Test.aspx through ASP.NET and gives back what the page sent (Html: its body, decoded).
 Public Module Pages
     Public ReadOnly SiteDir As String = Path.Combine(Path.GetTempPath(), "xlibtests-" & Guid.NewGuid().ToString("N"))
     Private oHost As Host
@@ -99,6 +99,6 @@ Public Module Pages
 
     Public Function Html(ByVal oJob As Action(Of TestPage), Optional ByVal sQuery As String = "", _
             Optional ByVal sServerName As String = "localhost") As String
-        Return Send(oJob, sQuery, sServerName).Body
+        Return HttpUtility.HtmlDecode(Send(oJob, sQuery, sServerName).Body)
     End Function
 End Module
