@@ -33,6 +33,7 @@ Public Class TestRequest
     Inherits SimpleWorkerRequest
     Private ReadOnly sServer As String
     Private ReadOnly twOut As TextWriter
+    Private bClosed As Boolean
     Public ReadOnly Headers As New StringWriter
 
     Public Sub New(ByVal sQuery As String, ByVal twWriter As TextWriter, ByVal sServerName As String)
@@ -58,7 +59,16 @@ Public Class TestRequest
     End Sub
 
     Public Overrides Sub SendResponseFromFile(ByVal sFile As String, ByVal nOffset As Long, ByVal nLength As Long)
-        twOut.Write(File.ReadAllText(sFile).Substring(nOffset, nLength))
+        If Not bClosed Then twOut.Write(File.ReadAllText(sFile).Substring(nOffset, nLength))
+    End Sub
+
+    Public Overrides Sub SendResponseFromMemory(ByVal aData() As Byte, ByVal nLength As Integer)
+        If Not bClosed Then MyBase.SendResponseFromMemory(aData, nLength)
+    End Sub
+
+    ' As a real server does, sends nothing after Response.Close.
+    Public Overrides Sub CloseConnection()
+        bClosed = True
     End Sub
 End Class
 
@@ -80,6 +90,7 @@ End Class
 
 ' Runs a job in Test.aspx through ASP.NET and gives back what the page sent (Html: its body, decoded).
 Public Module Pages
+    Public Const PostBack As String = "__EVENTTARGET="
     Public ReadOnly SiteDir As String = Path.Combine(Path.GetTempPath(), "xlibtests-" & Guid.NewGuid().ToString("N"))
     Private oHost As Host
 
