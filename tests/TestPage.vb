@@ -90,6 +90,7 @@ End Class
 
 ' Runs a job in Test.aspx through ASP.NET and gives back what the page sent (Html: its body, decoded).
 Public Module Pages
+    ' A query that makes ASP.NET take the request as a postback.
     Public Const PostBack As String = "__EVENTTARGET="
     Public ReadOnly SiteDir As String = Path.Combine(Path.GetTempPath(), "xlibtests-" & Guid.NewGuid().ToString("N"))
     Private oHost As Host
