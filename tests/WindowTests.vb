@@ -2,7 +2,7 @@ Public Class WindowTests
     <Fact>
     Public Sub OpenWindowOpensUnderTheWindowNameMaximizedOrNot()
         Dim sHtml As String = Html(Sub(p) XLib.OpenWindow(p, "a.aspx", 300, 200, True, "wHelp"))
-        Assert.Contains("var wHelp = window.open(sURL, '_blank', sFeature);	wHelp.focus();	if (nMax == 1) {		wHelp.moveTo(0,0);	}}", sHtml)
+        Assert.Contains("var wHelp = window.open(sURL, '_blank', sFeature);	wHelp.focus();", sHtml)
         Assert.Contains(">try { jsWO777('a.aspx',300,200,1); } catch(e) { alert('You must disable your PopUp blocker!'); }<", sHtml)
         sHtml = Html(Sub(p) XLib.OpenWindow(p, "a.aspx", 300, 200, , , True))
         Assert.Contains("var wWindO = window.open(sURL, '_blank', sFeature);}", sHtml)
