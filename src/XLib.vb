@@ -677,7 +677,7 @@ Public Class XLib
         If nLoc > 0 Then
             nVLoc = InStr(nLoc + 1, sStyle, ";", CompareMethod.Text)
             If nVLoc = 0 Then
-                sRet = Right(sStyle, Len(sStyle) - (nLoc + Len(sKey)))
+                sRet = Right(sStyle, Len(sStyle) - (nLoc + Len(sKey)) + 1)
             Else
                 sRet = Mid(sStyle, nLoc + Len(sKey), nVLoc - (nLoc + Len(sKey)))
             End If
